@@ -343,7 +343,7 @@ Public Class Form1
     Private Sub AddToProcessedFolder(ByVal cvFile As String)
 
         Try
-            Dim docPath As String = My.Computer.FileSystem.SpecialDirectories.MyDocuments & "\" & "CandidatesCreatedCVs\"
+            Dim docPath As String = Path.Combine(My.Computer.FileSystem.SpecialDirectories.MyDocuments, "CandidatesCreatedCVs") & Path.DirectorySeparatorChar
             If Not Directory.Exists(docPath) Then
                 Directory.CreateDirectory(docPath)
             End If
@@ -362,7 +362,7 @@ Public Class Form1
     Private Sub RejectedCV(ByVal cvFile As String)
 
         Try
-            Dim docPath As String = My.Computer.FileSystem.SpecialDirectories.MyDocuments & "\" & "RejectedCVs\"
+            Dim docPath As String = Path.Combine(My.Computer.FileSystem.SpecialDirectories.MyDocuments, "RejectedCVs") & Path.DirectorySeparatorChar
             If Not Directory.Exists(docPath) Then
                 Directory.CreateDirectory(docPath)
             End If
@@ -381,7 +381,7 @@ Public Class Form1
     Private Sub AddToDuplicatesFolder(ByVal cvFile As String)
 
         Try
-            Dim docPath As String = My.Computer.FileSystem.SpecialDirectories.MyDocuments & "\" & "DuplicateCVs\"
+            Dim docPath As String = Path.Combine(My.Computer.FileSystem.SpecialDirectories.MyDocuments, "DuplicateCVs") & Path.DirectorySeparatorChar
             If Not Directory.Exists(docPath) Then
                 Directory.CreateDirectory(docPath)
             End If
