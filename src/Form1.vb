@@ -68,6 +68,12 @@ Public Class Form1
     ''' When True, CreateCandidate stores an empty Comments value instead of the summary and skills.
     ''' </summary>
     Dim isDalviZo As Boolean = False
+    ''' <summary>
+    ''' The CV folder and source read from TextBox1 and ComboBox1 when Run is pressed, so the
+    ''' worker thread never reads the controls.
+    ''' </summary>
+    Dim cvFolder As String
+    Dim cvSource As String
 
     '--- Structure to hold each unique candidate record created
     Dim Candidates As New List(Of Candidate)
@@ -185,6 +191,9 @@ Public Class Form1
         End If
 
 
+        cvFolder = TextBox1.Text
+        cvSource = ComboBox1.Text
+
         '--- Run as background process
         If CheckBox1.Checked Then
             backTask = True
@@ -217,14 +226,15 @@ Public Class Form1
 
     ''' <summary>
     ''' Sends each file in the folder to the parsing service in turn. A CV that yields a new
-    ''' candidate is saved and attached, then moved to the processed folder. Duplicates and failed
-    ''' inserts are moved inside ExtractCVData. Any exception for a file counts as a failure and
-    ''' sends that file to the rejected folder, and the loop goes on to the next file.
+    ''' candidate is saved and attached, then moved to the processed folder. Duplicates, failed
+    ''' inserts and unreadable profiles are moved inside ExtractCVData. Any exception for a file
+    ''' counts as a failure and sends that file to the rejected folder, and the loop goes on to the
+    ''' next file.
     ''' </summary>
     Private Sub OnProcessCVs(ByVal sender As Object, ByVal e As DoWorkEventArgs)
 
         ' Process the CVs from the selected CV folder
-        Dim dirInfo As New IO.DirectoryInfo(TextBox1.Text)
+        Dim dirInfo As New IO.DirectoryInfo(cvFolder)
         Dim fiArray As IO.FileInfo() = dirInfo.GetFiles
 
         ' Will need to know current CV being processed if error occurs
@@ -545,7 +555,9 @@ Public Class Form1
                 MessageBox.Show(ex.ToString)
             End If
             failedCVs += 1
-            ' Returns before CreateCandidate, so nothing is written for this CV.
+            ' Returns before CreateCandidate, so nothing is written for this CV; the file goes to
+            ' the rejected folder like any other failure.
+            RejectedCV(cvFile)
             Return Nothing
         End Try
 
@@ -634,8 +646,6 @@ Public Class Form1
                     com.Append(skill + Environment.NewLine)
                 Next
 
-                'Replace any single quotes with double quotes so SQL insert works
-                com.Replace("'", "''")
                 summaryHighlights = com.ToString
             End If
 
@@ -644,8 +654,8 @@ Public Class Form1
             cand.ContactId = RSObjectModel.Application.Factory.GetStringkey
             currentId = cand.ContactId
 
-            ' StringLimit cuts the comments after quote doubling, so 5000 characters become the
-            ' first 3500.
+            ' StringLimit cuts the comments to their first 3500 characters before single quotes are
+            ' doubled, so the cut never splits a doubled quote and the SQL insert works.
             Dim insertContact As String = String.Format(sql.ToString, _
                                                         cand.ContactId, _
                                                         RSObjectModel.Application.LoginName, _
@@ -663,8 +673,8 @@ Public Class Form1
                                                         cand.HomeTel.ToString.Replace("'", "''"), _
                                                         cand.Email.ToString.Replace("'", "''"), _
                                                         DateTime.Now.ToString("yyyy-MM-dd"),
-                                                        StringLimit(summaryHighlights, 3500), _
-                                                        Me.ComboBox1.Text.Trim.Replace("'", "''"))
+                                                        StringLimit(summaryHighlights, 3500).Replace("'", "''"), _
+                                                        cvSource.Trim.Replace("'", "''"))
             ' The Candidates row is inserted only after the Contacts insert reports success.
             If RSObjectModel.Application.DataService.Datasave.SQLNonQuery(insertContact) Then
 
@@ -795,21 +805,24 @@ Public Class Form1
             winWord = New Word2000.Application
         End If
 
+        Dim document As Word2000.Document = Nothing
         Try
 
-            winWord.Documents.Open(cvfile, ReadOnly:=True)
+            document = winWord.Documents.Open(cvfile, ReadOnly:=True)
             ' Password-protected documents are not saved as RTF.
             If Not winWord.ActiveDocument.HasPassword Then
                 winWord.ActiveDocument.SaveAs(FileName:=newFile, FileFormat:=Word2000.WdSaveFormat.wdFormatRTF)
 
-                winWord.ActiveDocument.Close()
                 ' Marking Normal as saved stops Word asking to save the template when it quits.
                 winWord.NormalTemplate.Saved = True
             End If
+            ' Closed whether or not it was saved, so no document stays open in the shared Word.
+            winWord.ActiveDocument.Close()
 
 
         Catch ex As Exception
-            '--- Do nothing intentionally
+            '--- Close a document that opened, then end with no attachment
+            If document IsNot Nothing Then document.Close()
             Exit Sub
         End Try
 

@@ -45,11 +45,12 @@ Public Class Form1Tests
             h.AddCV("bob.htm", "<html><body><p>Bob Smith</p><p>bob@known.com</p></body></html>")
             h.AddCV("carl.rtf", "{\rtf1\ansi Carl Jones\par Mobile: 07888 123456\par}")
             h.AddCV("noname.txt", "Curriculum vitae 2024" & vbLf & "nothing else")
+            h.AddCV("noname2.txt", "Curriculum vitae 2024" & vbLf & "Email: nobody@example.com")
             h.Load()
             h.Control(Of ComboBox)("ComboBox1").Text = "Referral"
             h.Run(background:=False)
 
-            Assert.Equal("1 Candidate records were created, 2 duplicates, 1 failed to extract from CV", h.Messages.Last)
+            Assert.Equal("1 Candidate records were created, 2 duplicates, 2 failed to extract from CV", h.Messages.Last)
             Dim ann = H.Query("Select * From Contacts Where Email = 'ann@example.com'").Rows(0)
             Assert.Equal({"Ann", "O'Neil", "07700900111", "Referral"}, {ann("FirstName"), ann("LastName"), ann("MobileTel"), ann("ContactSource")})
             Dim id = ann("ContactId").ToString
@@ -59,7 +60,7 @@ Public Class Form1Tests
             Assert.Contains("Ann O'Neil", File.ReadAllText(Path.Combine(H.Docs, "FileServer", "CVSummaries", Month, id & ".rtf")))
             Assert.True(H.Moved("CandidatesCreatedCVs", "ann.txt"))
             Assert.True(H.Moved("DuplicateCVs", "bob.htm") AndAlso H.Moved("DuplicateCVs", "carl.rtf"))
-            Assert.True(H.Moved("RejectedCVs", "noname.txt"))
+            Assert.True(H.Moved("RejectedCVs", "noname.txt") AndAlso H.Moved("RejectedCVs", "noname2.txt"))
             Dim grid = h.Control(Of DataGridView)("DataGridView1")
             Assert.Equal(1, grid.Rows.Count)
             Assert.Equal("Ann O'Neil", grid.Rows(0).Cells("DisplayName").Value)
@@ -117,7 +118,7 @@ Public Class Form1Tests
 
     <Fact>
     Public Sub Comments_AreEmptyForDalviZo_AndCutAt3500()
-        Dim summary = "Summary: " & New String("x"c, 4000) & "'"
+        Dim summary = "Summary: " & New String("x"c, 3499) & "'" & New String("x"c, 600)
         Using h As New H()
             H.Exec("Insert Into Services (ServiceType, AuthorisationCode) Values (0, '084123')")
             h.AddCV("eve.txt", "Eve Ray" & vbLf & "eve@example.com" & vbLf & summary)
@@ -129,7 +130,7 @@ Public Class Form1Tests
             h.AddCV("eve.txt", "Eve Ray" & vbLf & "eve@example.com" & vbLf & summary)
             h.Load()
             h.Run(background:=False)
-            Assert.Equal(3500, H.Query("Select Comments From Contacts").Rows(0)(0).ToString.Length)
+            Assert.Equal(New String("x"c, 3499) & "'", H.Query("Select Comments From Contacts").Rows(0)(0))
         End Using
     End Sub
 End Class
