@@ -424,127 +424,127 @@ Public Class Form1
             ' FirstName, LastName and DisplayName. With no PersonName at all, cand is Nothing and
             ' the next assignment throws, which the catch counts as a failure.
             cand = (From item In doc.Descendants("PersonName") Select New Candidate With {.FirstName = If(item.Element("GivenName") IsNot Nothing, item.Element("GivenName").Value, "FirstName"), .LastName = If(item.Element("FamilyName") IsNot Nothing, item.Element("FamilyName").Value, "LastName"), .DisplayName = If(item.Element("FormattedName") IsNot Nothing, item.Element("FormattedName").Value, "DisplayName")}).ElementAtOrDefault(0)
-            Dim contacts = (From item In doc.Descendants("ExecutiveSummary") Select item)
-            If contacts.Any Then
+            Dim elements = (From item In doc.Descendants("ExecutiveSummary") Select item)
+            If elements.Any Then
                 ' Getting some contact details
-                For Each contact In contacts
+                For Each element In elements
                     ' Every ExecutiveSummary is assigned in turn, so the last one becomes Notes.
-                    cand.Notes = contact.Value
+                    cand.Notes = element.Value
                 Next
             End If
 
-            contacts = (From item In doc.Descendants("ContactInfo") Select item)
-            If contacts.Any Then
+            elements = (From item In doc.Descendants("ContactInfo") Select item)
+            If elements.Any Then
                 ' Getting some contact details
-                For Each contact In contacts.Descendants("Mobile")
-                    For Each address In contact.Elements("SubscriberNumber")
+                For Each element In elements.Descendants("Mobile")
+                    For Each number In element.Elements("SubscriberNumber")
                         ' Exit For leaves only the inner loop, so each Mobile element overwrites
                         ' the previous one and the first number of the last Mobile wins. Example:
                         ' 7700900123 becomes 07700900123.
-                        cand.MobileTel = "0" & address.Value    'Add in the mobile number prefix of zero
+                        cand.MobileTel = "0" & number.Value    'Add in the mobile number prefix of zero
                         Exit For
                     Next
                 Next
             End If
 
-            contacts = (From item In doc.Descendants("Telephone") Select item)
-            If contacts.Any Then
+            elements = (From item In doc.Descendants("Telephone") Select item)
+            If elements.Any Then
                 ' Getting some contact details
-                For Each contact In contacts
-                    For Each address In contact.Elements("SubscriberNumber")
+                For Each element In elements
+                    For Each number In element.Elements("SubscriberNumber")
                         ' Same pattern as the mobile number: the last Telephone's first
                         ' SubscriberNumber becomes HomeTel, with no prefix added.
-                        cand.HomeTel = address.Value
+                        cand.HomeTel = number.Value
                         Exit For
                     Next
                 Next
             End If
 
-            contacts = (From item In doc.Descendants("AddressLine") Select item)
-            If contacts.Any Then
+            elements = (From item In doc.Descendants("AddressLine") Select item)
+            If elements.Any Then
                 ' Getting some contact details
-                For Each contact In contacts
+                For Each element In elements
                     ' For each address field from here on, the first matching element anywhere in
                     ' the profile is taken.
-                    cand.AddressLine1 = contact.Value
+                    cand.AddressLine1 = element.Value
                     Exit For
                 Next
             End If
 
-            contacts = (From item In doc.Descendants("CountryCode") Select item)
-            If contacts.Any Then
+            elements = (From item In doc.Descendants("CountryCode") Select item)
+            If elements.Any Then
                 ' Getting some contact details
-                For Each contact In contacts
-                    cand.Country = contact.Value
+                For Each element In elements
+                    cand.Country = element.Value
                     Exit For
                 Next
             End If
 
-            contacts = (From item In doc.Descendants("Municipality") Select item)
-            If contacts.Any Then
+            elements = (From item In doc.Descendants("Municipality") Select item)
+            If elements.Any Then
                 ' Getting some contact details
-                For Each contact In contacts
-                    cand.City = contact.Value
+                For Each element In elements
+                    cand.City = element.Value
                     Exit For
                 Next
             End If
 
-            contacts = (From item In doc.Descendants("Region") Select item)
-            If contacts.Any Then
+            elements = (From item In doc.Descendants("Region") Select item)
+            If elements.Any Then
                 ' Getting some contact details
-                For Each contact In contacts
-                    cand.County = contact.Value
+                For Each element In elements
+                    cand.County = element.Value
                     Exit For
                 Next
             End If
 
-            contacts = (From item In doc.Descendants("PostalCode") Select item)
-            If contacts.Any Then
+            elements = (From item In doc.Descendants("PostalCode") Select item)
+            If elements.Any Then
                 ' Getting some contact details
-                For Each contact In contacts
-                    cand.Postcode = contact.Value
+                For Each element In elements
+                    cand.Postcode = element.Value
                     Exit For
                 Next
             End If
 
-            contacts = (From item In doc.Descendants("ContactInfo") Select item)
-            If contacts.Any Then
+            elements = (From item In doc.Descendants("ContactInfo") Select item)
+            If elements.Any Then
                 ' Getting some contact details
-                For Each contact In contacts.Descendants("InternetEmailAddress")
+                For Each element In elements.Descendants("InternetEmailAddress")
                     ' Email is searched only under ContactInfo, and the first match wins.
-                    cand.Email = contact.Value
+                    cand.Email = element.Value
                     Exit For
                 Next
             End If
 
-            contacts = (From item In doc.Descendants("Competency") Select item)
-            If contacts.Any Then
+            elements = (From item In doc.Descendants("Competency") Select item)
+            If elements.Any Then
                 ' Getting some contact details
-                For Each contact In contacts
+                For Each element In elements
                     ' Each Competency must carry a name attribute; one without it throws, and the
                     ' whole CV fails.
-                    cand.Skills.Add(contact.Attribute("name").Value)
+                    cand.Skills.Add(element.Attribute("name").Value)
                 Next
             End If
 
-            contacts = (From item In doc.Descendants("Title") Select item)
-            If contacts.Any Then
+            elements = (From item In doc.Descendants("Title") Select item)
+            If elements.Any Then
                 ' Getting some contact details
-                For Each contact In contacts
+                For Each element In elements
                     ' Once JobTitle holds a non-empty value, later Titles are ignored; OrgName
                     ' fills Company by the same rule.
                     If String.IsNullOrEmpty(cand.JobTitle) Then
-                        cand.JobTitle = contact.Value
+                        cand.JobTitle = element.Value
                     End If
                 Next
             End If
 
-            contacts = (From item In doc.Descendants("OrgName") Select item)
-            If contacts.Any Then
+            elements = (From item In doc.Descendants("OrgName") Select item)
+            If elements.Any Then
                 ' Getting some contact details
-                For Each contact In contacts
+                For Each element In elements
                     If String.IsNullOrEmpty(cand.Company) Then
-                        cand.Company = contact.Value
+                        cand.Company = element.Value
                     End If
                 Next
             End If
